@@ -31,7 +31,8 @@ Public Class AlnedexClient
     Private Const mMaxBuffString = 16000
 
     Public Sub New()
-
+        mUserName = My.Settings.RDUsername
+        mPassword = My.Settings.RDPassword
     End Sub
 
     ''' <summary>
@@ -1735,8 +1736,11 @@ Public Class AlnedexClient
     End Sub
 
     Public Sub EditAccountSettings()
-        Dim lDialog As New DlgAccountSettings
-        lDialog.ShowSettingsDialog(ApplicationName, PurchaseUrl)
+        Dim lDialog As New DlgAccountSetup
+        If lDialog.ShowSetupDialog(ApplicationName, ServerIP, ServerPort, PurchaseUrl, TermsUrl) = DialogResult.OK Then
+            UserName = My.Settings.RDUsername
+            Password = My.Settings.RDPassword
+        End If
     End Sub
 
 End Class
