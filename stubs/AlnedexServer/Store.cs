@@ -218,7 +218,7 @@ namespace AlnedexServer
                 case "Send": return Send(account, r, ip);
                 case "RDGetListOfJobs":
                     var lines = JobsOf(account).OrderByDescending(j => ParseTime(j.Time)).ThenByDescending(j => j.Id).Select(j => string.Join(";",
-                        j.Recipients.Count, j.Status, j.From, j.Time, j.Ip, Encode(j.Subject), j.Id, Encode(j.Subject.Replace(";", "\u00b0")))).ToArray();
+                        j.Recipients.Count, j.Status, j.From, j.Time, j.Ip, Encode(j.Subject, true), j.Id, Encode(j.Subject, false).Replace(";", "\u00b0"))).ToArray();
                     return new Reply("RDListOfJobs", string.Join("\r", lines));
                 case "RDRetrieveForms": return RetrieveForms(account, r.Get("Message"));
                 case "RDImportContacts": return ImportContacts(account, r);
@@ -288,9 +288,10 @@ namespace AlnedexServer
             return JobsOf(account).Sum(j => j.Recipients.Count);
         }
 
-        private static string Encode(string text)
+        /// <summary>Base64 where the text is not plain ASCII; a mailing name also where it holds a ";".</summary>
+        private static string Encode(string text, bool isName)
         {
-            if (text.All(c => c < 128) && !text.Contains(";")) return text;
+            if (text.All(c => c < 128) && !(isName && text.Contains(";"))) return text;
             return "=?UTF-8?B?" + Convert.ToBase64String(Encoding.UTF8.GetBytes(text)) + "=?=";
         }
 
@@ -375,7 +376,7 @@ namespace AlnedexServer
                 int count = Regex.Matches(message, Regex.Escape(trigger.Phrase), RegexOptions.IgnoreCase).Count;
                 if (count == 0) continue;
                 total += count * trigger.Score;
-                report.AppendLine(string.Format(CultureInfo.InvariantCulture, "\"{0}\" found {1} time(s): {2:0.0}", trigger.Phrase, count, count * trigger.Score));
+                report.Append(string.Format(CultureInfo.InvariantCulture, "\"{0}\" found {1} time(s): {2:0.0}\r\n", trigger.Phrase, count, count * trigger.Score));
             }
             if (total == 0) return new Reply("SpamTriggerReport", "No spam triggers found");
             report.Append(string.Format(CultureInfo.InvariantCulture, "Total score: {0:0.0}", total));
