@@ -25,7 +25,15 @@ Public Module MailService
             "donotemail|demo|blocked@example.org||2026/01/01 08:00:00|Unsubscribed|by link") & vbLf)
         Dim lCertificate = TrustedCertificate()
         Dim lServer As New AlnedexServer.Server(New AlnedexServer.Store(lData, 0))
-        mPort = lServer.Listen(0, False, Nothing)
+        ' DlgAccountSetup takes the port as an Int16: a free port below 32768.
+        Dim lTry = 20000 + New Random().Next(10000)
+        While mPort = 0
+            Try
+                mPort = lServer.Listen(lTry, False, Nothing)
+            Catch ex As Net.Sockets.SocketException
+                lTry += 1
+            End Try
+        End While
         mSSLPort = lServer.Listen(0, True, lCertificate)
         mDelayedPort = New AlnedexServer.Server(New AlnedexServer.Store(lData, 3600)).Listen(0, False, Nothing)
         Return lData
