@@ -45,9 +45,14 @@ Public Module MailService
         Dim lPfx = Path.Combine(lFolder, "localhost.pfx")
         If Not File.Exists(lPfx) Then
             Directory.CreateDirectory(lFolder)
-            Run("openssl", "req -x509 -newkey rsa:2048 -nodes -subj /CN=localhost -addext subjectAltName=DNS:localhost -days 3650 -keyout key.pem -out cert.pem", lFolder)
+            Run("openssl", "req -x509 -newkey rsa:2048 -nodes -subj ""/CN=localhost/O=LorlaTra tests"" -addext subjectAltName=DNS:localhost -days 3650 -keyout key.pem -out cert.pem", lFolder)
             Run("openssl", "pkcs12 -export -certpbe PBE-SHA1-3DES -keypbe PBE-SHA1-3DES -macalg sha1 -out localhost.pfx -inkey key.pem -in cert.pem -passout pass:test", lFolder)
-            Run("cert-sync", "--user cert.pem", lFolder)
+            ' cert-sync --user makes the user's list the one it is given: the certificates it holds stay in it.
+            Dim lBundle = File.ReadAllText(Path.Combine(lFolder, "cert.pem"))
+            Dim lTrusted = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "new-certs", "Trust")
+            If Directory.Exists(lTrusted) Then lBundle &= String.Concat(Directory.GetFiles(lTrusted).Select(Function(f) vbLf & File.ReadAllText(f)))
+            File.WriteAllText(Path.Combine(lFolder, "trusted.pem"), lBundle)
+            Run("cert-sync", "--user trusted.pem", lFolder)
         End If
         Return New X509Certificate2(lPfx, "test")
     End Function
