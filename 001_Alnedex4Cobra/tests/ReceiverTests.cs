@@ -3,6 +3,8 @@ using System.Linq;
 using Alnedex4Cobra.Classes;
 using Cobra.Common;
 using Cobra.Common.Database.BusinessObjects.Data;
+using Cobra.Common.Database.Data;
+using Cobra.Common.Database.Interfaces;
 using DevExpress.Xpo;
 using Xunit;
 
@@ -62,6 +64,8 @@ namespace Alnedex4Cobra.Tests
             Assert.Equal("Notiz;Company;", r.SelectedFieldDisplayNames);
             Assert.Equal("a\\;b", r.GetFieldValue("NOTE"));
             Assert.Equal("", r.GetFieldValue("NOSUCHFIELD"));
+            r.SetSelectedFields("COMPANY;COMPANY;");
+            Assert.Equal("Muster GmbH;Muster GmbH;", r.SelectedFieldValues);
         }
 
         [Fact]
@@ -77,6 +81,30 @@ namespace Alnedex4Cobra.Tests
             r.UnsubscribeFromNewsletter();
             r.SetSelectedFields("");
             Assert.True(r.HasUnsubscribed);
+        }
+
+        private class KeywordManagerWithoutBind : IKeywordManager
+        {
+            public readonly List<int> Added = new List<int>();
+            public bool AutoCommit { get; set; }
+            public Keyword FindKeyword(string text, KeywordCreation creation, bool createIfMissing) { return new Keyword { ID = 1, Text = text }; }
+            public void AddKeyword(int keywordID, AddressScope scope) { Added.Add(keywordID); }
+        }
+
+        [Fact]
+        public void ReportsAKeywordManagerItCannotPointAtTheAddressAndAddsNoKeyword()
+        {
+            var manager = new KeywordManagerWithoutBind();
+            CobraMain.Container.Register<IKeywordManager>(manager);
+            try
+            {
+                Assert.StartsWith("Error in Receiver.SetKeyword to record '1'", new Receiver(new List<int> { 1 }).SetKeyword("Unbound"));
+                Assert.Empty(manager.Added);
+            }
+            finally
+            {
+                CobraMain.Container.Register<IKeywordManager>(Plugin.Crm);
+            }
         }
     }
 }

@@ -1,7 +1,11 @@
 using System.Collections.Generic;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading;
 using System.Windows.Forms;
 using Alnedex4Cobra.Classes;
+using Alnedex4Cobra.Properties;
 using Alnedex4Cobra.Wnd;
 using Cobra.Common;
 using Cobra.Common.Database.BusinessObjects.Data;
@@ -41,6 +45,54 @@ namespace Alnedex4Cobra.Tests
                 resume.PerformClick();
             }
             Assert.Equal("Delivering", new AlnedexHelper().GetAlnedexClient().RetrieveJobInformation("J2").Status);
+        }
+
+        [Fact]
+        public void DlgMailingsShowsWhyTheJobListFailedAndCloses()
+        {
+            // A service that takes the login and then fails the job list.
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            new Thread(() =>
+            {
+                for (int i = 0; i < 2; i++)
+                    using (var client = listener.AcceptTcpClient())
+                    {
+                        var stream = client.GetStream();
+                        string request = "";
+                        var buffer = new byte[16384];
+                        while (!request.Contains("<FinishedXMLStream>"))
+                            request += System.Text.Encoding.UTF8.GetString(buffer, 0, stream.Read(buffer, 0, buffer.Length));
+                        var reply = request.Contains("RetrieveInfo") ? new AlnedexServer.Reply("Here are the Account Stats", "0") : new AlnedexServer.Reply("Failed", "Service in maintenance");
+                        var bytes = System.Text.Encoding.UTF8.GetBytes(AlnedexServer.Server.FormatReply(reply));
+                        stream.Write(bytes, 0, bytes.Length);
+                    }
+            }) { IsBackground = true }.Start();
+            int port = Settings.Default.ServerPort;
+            Settings.Default.ServerPort = ((IPEndPoint)listener.LocalEndpoint).Port;
+            string message = null;
+            var timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += (sender, e) =>
+            {
+                var box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm");
+                if (box == null) return;
+                timer.Stop();
+                message = Plugin.Field<string>(box, "msgbox_text");
+                box.Close();
+            };
+            try
+            {
+                timer.Start();
+                using (var dlg = new DlgMailings())
+                    Assert.Equal(DialogResult.Cancel, dlg.ShowDialog());
+                Assert.Equal("Service in maintenance", message);
+            }
+            finally
+            {
+                timer.Dispose();
+                Settings.Default.ServerPort = port;
+                listener.Stop();
+            }
         }
 
         [Fact]

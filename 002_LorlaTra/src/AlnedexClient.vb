@@ -5,6 +5,7 @@ Imports System.Net.Sockets
 Imports System.Security.Authentication
 Imports System.Security.Cryptography.X509Certificates
 Imports System.Net.Security
+Imports System.Security.Cryptography
 
 Public Class AlnedexClient
     Public Event GotResult(ByVal aResult As String)
@@ -32,8 +33,26 @@ Public Class AlnedexClient
 
     Public Sub New()
         mUserName = My.Settings.RDUsername
-        mPassword = My.Settings.RDPassword
+        mPassword = UnprotectPassword(My.Settings.RDPassword)
     End Sub
+
+    ''' <summary>
+    ''' The saved password is kept encrypted for the current user.
+    ''' </summary>
+    Friend Shared Function ProtectPassword(aPassword As String) As String
+        Return Convert.ToBase64String(ProtectedData.Protect(UTF8Encoding.UTF8.GetBytes(aPassword), Nothing, DataProtectionScope.CurrentUser))
+    End Function
+
+    ''' <summary>
+    ''' A password that an older version saved in plain text is read as it is.
+    ''' </summary>
+    Friend Shared Function UnprotectPassword(aSavedPassword As String) As String
+        Try
+            Return UTF8Encoding.UTF8.GetString(ProtectedData.Unprotect(Convert.FromBase64String(aSavedPassword), Nothing, DataProtectionScope.CurrentUser))
+        Catch ex As Exception
+            Return aSavedPassword
+        End Try
+    End Function
 
     ''' <summary>
     ''' Pass in the Certificate name - for example LorlaTra.com
@@ -373,6 +392,7 @@ Public Class AlnedexClient
                     Catch ex As Exception
                         lJI.FormName = "Could not parse"
                         lJI.ID = "error"
+                        lList.Add(lJI)
                     End Try
                 End If
             Next
@@ -427,6 +447,7 @@ Public Class AlnedexClient
                     Catch ex As Exception
                         lJI.MailingName = "Could not parse"
                         lJI.JobID = "error"
+                        lList.Add(lJI)
                     End Try
                 End If
             Next
@@ -445,7 +466,8 @@ Public Class AlnedexClient
         Dim st = aString
         If st.Contains("=?UTF-8?B?") Then
             st = st.Replace("=?UTF-8?B?", "")
-            st = st.Replace("=?=", "")
+            st = st.Replace("?=", "").TrimEnd("="c)
+            st = st.PadRight(st.Length + (4 - st.Length Mod 4) Mod 4, "="c)
             Dim bytes As Byte() = Convert.FromBase64String(st)
             st = System.Text.UTF8Encoding.UTF8.GetString(bytes)
             Return st
@@ -611,7 +633,9 @@ Public Class AlnedexClient
             End If
 
         Catch ex As Exception
-
+            mHasError = True
+            mErrorDetails = "Exception in PerformSpamCheck():" & ex.ToString
+            Return Nothing
         End Try
 
         Return lSpamCheckResult
@@ -644,7 +668,7 @@ Public Class AlnedexClient
         Dim lGetServerAddress As New System.Net.WebClient
         Try
             Dim lResponseString As String
-            lResponseString = lGetServerAddress.DownloadString("http://www.mailservice.example/rds.htm")
+            lResponseString = lGetServerAddress.DownloadString("https://www.mailservice.example/rds.htm")
             Return lResponseString
         Catch ex As Exception
             Return "Failure: " & ex.ToString & " - please check your internet connection"
@@ -695,6 +719,8 @@ Public Class AlnedexClient
                     Console.WriteLine("Inner exception: {0}", e.InnerException.Message)
                 End If
                 lResponse.MessageToUser() = "Error: Authentication failed. " & e.ToString
+                mHasError = True
+                mErrorDetails = lResponse.MessageToUser()
                 client.Close()
                 Return lResponse
             End Try
@@ -728,11 +754,17 @@ Public Class AlnedexClient
             sslStream.Close()
 
             lResponse.CreateFromCrudeString(lResults)
-            Return lResponse
+            mConnectionStatus = ConnectionStatus.SUCCESSFUL
+            RaiseEvent GotResult(lResponse.ResponseString())
 
         Catch ex As Exception
             lResponse.MessageToUser = "Error: " & ex.ToString()
+            mHasError = True
+            mErrorDetails = lResponse.MessageToUser
+            mConnectionStatus = ConnectionStatus.OTHER_ERROR
         End Try
+        mLastResponseString = lResponse.ResponseString()
+        mLastResponseComment = lResponse.MessageToUser()
         Return lResponse
 
     End Function
@@ -829,8 +861,8 @@ Public Class AlnedexClient
                 socket.Connect(ServerIP, Convert.ToInt32(ServerPort))
             Catch ex As SocketException
                 iResult = ex.ErrorCode
-
-
+                mHasError = True
+                mConnectionStatus = ConnectionStatus.OTHER_ERROR
                 mErrorDetails = "AlnedexClient.ConnectToServer: Could not connect to " & ServerIP & ":" & ServerPort
                 Return lResponse
             End Try
@@ -883,7 +915,7 @@ Public Class AlnedexClient
                         iBytesReceived = socket.Available()
                     End While
 
-                    If sCumulativeReceivedA = "" Then
+                    If sLastMsgReceivedA = "" Then
                         iTimedOut = iTimedOut + 300
                         If iTimedOut >= sm_iTimeout Then
                             mHasError = True
@@ -971,14 +1003,8 @@ Public Class AlnedexClient
                 'Create Byte array
                 lChars = lSubStr.ToCharArray()
 
-                'Copy to a byte array
-                Dim i As Integer
-                Dim lByteArray() As Byte
-                ReDim lByteArray(mMaxBuffString)
-                ReDim lByteArray(lChars.Length - 1)
-                For i = 0 To lChars.Length - 1
-                    lByteArray(i) = Asc(lChars.GetValue(i).ToString)
-                Next
+                'Copy to a byte array, UTF-8 as the server reads it
+                Dim lByteArray() As Byte = UTF8Encoding.UTF8.GetBytes(lChars)
 
                 aSocket.Send(lByteArray)
 
@@ -1714,10 +1740,12 @@ Public Class AlnedexClient
             End With
             ' Domain key generation takes up to 30 seconds.
             ' Let's up the timeout for this command.
+            Dim lTimeout = Timeout
             Timeout = 120000
             Dim lResponse = New RDXMLResponse
 
             lResponse = SendCommand(lCommand)
+            Timeout = lTimeout
             If lResponse.ResponseString = "RDCreateDomainKeyOk" Then
                 Return lResponse.MessageToUser()
             End If
@@ -1739,7 +1767,7 @@ Public Class AlnedexClient
         Dim lDialog As New DlgAccountSetup
         If lDialog.ShowSetupDialog(ApplicationName, ServerIP, ServerPort, PurchaseUrl, TermsUrl) = DialogResult.OK Then
             UserName = My.Settings.RDUsername
-            Password = My.Settings.RDPassword
+            Password = UnprotectPassword(My.Settings.RDPassword)
         End If
     End Sub
 

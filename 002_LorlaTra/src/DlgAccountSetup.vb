@@ -55,7 +55,7 @@ Public Class DlgAccountSetup
                 DialogResult = Windows.Forms.DialogResult.OK
                 My.Settings.RDEmail = EFromEmailAddress.Text
                 My.Settings.RDName = EFromEmailAddress.Text
-                My.Settings.RDPassword = EPassword.Text
+                My.Settings.RDPassword = AlnedexClient.ProtectPassword(EPassword.Text)
                 My.Settings.RDUsername = EUserName.Text
                 My.Settings.Save()
                 Me.Close()

@@ -101,7 +101,7 @@ Public Class DlgTrialSignUp
         'successful
         MsgBox("Account created. Your user ID is: " & anAlnedexUser, MsgBoxStyle.Information, Me.mProductName)
         My.Settings.RDUsername = anAlnedexUser
-        My.Settings.RDPassword = EPassword.Text
+        My.Settings.RDPassword = AlnedexClient.ProtectPassword(EPassword.Text)
         My.Settings.RDEmail = Me.EEmail.Text
         My.Settings.RDName = Me.EName.Text
         My.Settings.Save()

@@ -27,10 +27,10 @@ Public Class MessageDefinition
         Dim PlainTextBody As String = ""
         Dim MyAttachment As String = ""
 
-        SubjectLine = Me.SubjectLine
+        SubjectLine = ConvertToBase64RFC(Me.SubjectLine, True)
         FromAddress = Me.FromAddress
         HTMLCode = Me.HtmlText
-        PlainTextBody = Me.PlainText
+        PlainTextBody = ConvertToBase64RFC(Me.PlainText, False)
 
         ' Images run first so that folder references become cid: links before tracking rewrites
         ' any href. If no image folder is set, MyAttachment stays "".
@@ -158,10 +158,10 @@ Public Class MessageDefinition
             'encapsulate the string data inside a UTF8 base 64 declaration as per RFC 2047
 
             If includeISO = True Then
-                Dim returnString As String = "=?UTF-8?B?" & base64String & "=?="
+                Dim returnString As String = "=?UTF-8?B?" & base64String & "?="
                 Return returnString
             Else
-                Return base64String
+                Return Convert.ToBase64String(byteArray, Base64FormattingOptions.InsertLineBreaks)
             End If
 
         Else
@@ -324,8 +324,7 @@ Public Class MessageDefinition
     End Function
 
     ''' <summary>
-    ''' A read failure returns "Error: " plus the exception text, which then takes the place of the
-    ''' image data.
+    ''' A read failure is thrown on, so that no message is built without the image.
     ''' </summary>
     Private Function EncodeBase64File(ByVal aFileName) As String
 
@@ -334,11 +333,11 @@ Public Class MessageDefinition
         Try
 
             bytes = System.IO.File.ReadAllBytes(aFileName)
-            Dim base64 As String = System.Convert.ToBase64String(bytes)
+            Dim base64 As String = System.Convert.ToBase64String(bytes, Base64FormattingOptions.InsertLineBreaks)
             Return base64
 
         Catch ex As Exception
-            Return "Error: " & ex.ToString
+            Throw
         End Try
 
     End Function
@@ -363,7 +362,7 @@ Public Class MessageDefinition
 
         ElseIf InStr(LCase(aFileName), ".jpg") > 0 Or InStr(LCase(aFileName), ".jpeg") > 0 Then
             aFileName = "<" & aFileName & ">"
-            ReturnValue = ReturnValue & "Content-Type: image/jpg" & vbCrLf
+            ReturnValue = ReturnValue & "Content-Type: image/jpeg" & vbCrLf
             ReturnValue = ReturnValue & "Content-Transfer-Encoding: base64" & vbCrLf
             ReturnValue = ReturnValue & "Content-ID: " & aFileName & vbCrLf
             ReturnValue = ReturnValue & vbCrLf

@@ -24,28 +24,27 @@ Class RDXMLCommand
 
 
     ''' <summary>
-    ''' Every attribute must be present. A missing one makes .Value throw, the catch swallows it,
-    ''' and the fields after it keep their previous values.
+    ''' A missing attribute reads as "".
     ''' </summary>
     Public Sub CreateFromNode(ByVal aCommand As XmlNode)
 
         Try
 
-            Command = aCommand.Attributes("CMD").Value.ToString
-            UserName = aCommand.Attributes("User").Value.ToString
-            Password = aCommand.Attributes("UserPassword").Value.ToString
-            UserEmailAddress = aCommand.Attributes("UserAddress").Value.ToString
-            Fields = aCommand.Attributes("Fields").Value.ToString
-            Logfile = aCommand.Attributes("Log").Value.ToString
-            Message = aCommand.Attributes("Message").Value.ToString
-            MacAddress = aCommand.Attributes("Mac").Value.ToString
-            Name = aCommand.Attributes("Name").Value.ToString
-            SenderIP = aCommand.Attributes("SenderIP").Value.ToString
-            NewPassword = aCommand.Attributes("NewPassword").Value.ToString
-            JobID = aCommand.Attributes("JobID").Value.ToString
-            RecipientCount = aCommand.Attributes("RecipientCount").Value.ToString
-            RecipientList = aCommand.Attributes("RecipientList").Value.ToString
-            EUVersion = aCommand.Attributes("EUVersion").Value.ToString
+            Command = If(aCommand.Attributes("CMD")?.Value, "")
+            UserName = If(aCommand.Attributes("User")?.Value, "")
+            Password = If(aCommand.Attributes("UserPassword")?.Value, "")
+            UserEmailAddress = If(aCommand.Attributes("UserAddress")?.Value, "")
+            Fields = If(aCommand.Attributes("Fields")?.Value, "")
+            Logfile = If(aCommand.Attributes("Log")?.Value, "")
+            Message = If(aCommand.Attributes("Message")?.Value, "")
+            MacAddress = If(aCommand.Attributes("Mac")?.Value, "")
+            Name = If(aCommand.Attributes("Name")?.Value, "")
+            SenderIP = If(aCommand.Attributes("SenderIP")?.Value, "")
+            NewPassword = If(aCommand.Attributes("NewPassword")?.Value, "")
+            JobID = If(aCommand.Attributes("JobID")?.Value, "")
+            RecipientCount = If(aCommand.Attributes("RecipientCount")?.Value, "")
+            RecipientList = If(aCommand.Attributes("RecipientList")?.Value, "")
+            EUVersion = If(aCommand.Attributes("EUVersion")?.Value, "")
         Catch ex As Exception
             LogCall("RDXMLCommand.CreateFromNode CatchAll Exception: " & ex.ToString)
         End Try

@@ -21,6 +21,7 @@ Public Class AccountSetupTests
         lTimer.Dispose()
         Assert.Equal("demo", lClient.UserName)
         Assert.Equal("demo123", New AlnedexClient().Password)
+        Assert.DoesNotContain("demo123", Global.LorlaTra.My.MySettings.Default.RDPassword)
         Assert.Equal("1000", lClient.RetrieveAccountStat().TotalEmailCredits)
     End Sub
 

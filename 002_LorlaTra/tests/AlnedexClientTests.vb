@@ -90,14 +90,41 @@ Public Class AlnedexClientTests
     <Fact>
     Public Sub ReadsAJobItsStatisticsAndTestResult()
         Dim lClient = Demo()
-        Dim lJobID = lClient.SendMailing(Message("Grüße; aus Köln"), Contacts("anna@example.org", "carl@nowhere.invalid", "blocked@example.org"))
+        Dim lJobID = lClient.SendMailing(Message("Grüße; aus Łódź"), Contacts("anna@example.org", "carl@nowhere.invalid", "blocked@example.org"))
         Dim lJob = lClient.RetrieveJobs().First(Function(j) j.JobID = lJobID)
-        Assert.Equal("Grüße; aus Köln|Grüße; aus Köln|Finished", Values(lJob.Subject, lJob.MailingName, lJob.Status))
+        Assert.Equal("Grüße; aus Łódź|Grüße; aus Łódź|Finished", Values(lJob.Subject, lJob.MailingName, lJob.Status))
         Dim lStats = lClient.RetrieveJobStatistics(lJobID)
         Assert.Equal("3|1|0|1|0|0|1|0", Values(lStats.TotalRecipients, lStats.Success, lStats.UserUnknown, lStats.HostUnknown,
                                                lStats.RelayDenied, lStats.OtherError, lStats.DoNotEmail, lStats.Timeout))
         Dim lTest = lClient.RetrieveTestMessageResult(lJobID)
         Assert.Equal("250|250 OK", Values(lTest.ResultCode, lTest.ResultExplanation))
+    End Sub
+
+    <Fact>
+    Public Sub ReadsBackASubjectSentAsAnEncodedWord()
+        Dim lMessage = Message("Café")
+        lMessage.EncodeBase64 = True
+        Dim lClient = Demo()
+        Dim lJobID = lClient.SendMailing(lMessage, Contacts("anna@example.org"))
+        Assert.Equal("Café", lClient.RetrieveJobs().First(Function(j) j.JobID = lJobID).Subject)
+    End Sub
+
+    <Fact>
+    Public Sub GivesUpOnAServerThatStopsInTheMiddleOfItsReply()
+        Dim lListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        lListener.Start()
+        Threading.Tasks.Task.Run(Sub()
+                                     Using lSocket = lListener.AcceptSocket()
+                                         lSocket.Send(Text.Encoding.UTF8.GetBytes("<RDXML>Here are"))
+                                         Threading.Thread.Sleep(5000)
+                                     End Using
+                                 End Sub)
+        Dim lClient = Demo()
+        lClient.ServerPort = CType(lListener.LocalEndpoint, Net.IPEndPoint).Port
+        lClient.Timeout = 1000
+        Assert.True(Threading.Tasks.Task.Run(Sub() lClient.RetrieveAccountStat()).Wait(5000))
+        Assert.Equal(AlnedexClient.ConnectionStatus.TIME_OUT, lClient.GetConnectionStatus())
+        lListener.Stop()
     End Sub
 
     <Fact>
@@ -205,6 +232,8 @@ Public Class AlnedexClientTests
         lClient.UseSSL = True
         Assert.Equal("1000", lClient.RetrieveAccountStat().TotalEmailCredits)
         Assert.False(lClient.HasError)
+        Assert.Equal("Here are the Account Stats", lClient.GetLastServerResponse())
+        Assert.Equal(AlnedexClient.ConnectionStatus.SUCCESSFUL, lClient.GetConnectionStatus())
         Dim lJobID = lClient.SendMailing(Message("Über SSL"), Contacts("anna@example.org"))
         Assert.Equal("Über SSL", lClient.RetrieveJobs().First(Function(j) j.JobID = lJobID).Subject)
     End Sub

@@ -24,6 +24,17 @@ Public Class MessageDefinitionTests
     End Sub
 
     <Fact>
+    Public Sub EncodesSubjectAndPlainTextWhenAsked()
+        Dim lMessage = NewMessage()
+        lMessage.SubjectLine = "Café"
+        lMessage.PlainText = "Grüße"
+        lMessage.EncodeBase64 = True
+        Dim lMime = lMessage.GetMimeCode()
+        Assert.Contains("Subject: =?UTF-8?B?Q2Fmw6k=?=" & vbCrLf, lMime)
+        Assert.Contains("Content-Type: text/plain" & vbCrLf & "Content-Transfer-Encoding: base64" & vbCrLf & vbCrLf & "R3LDvMOfZQ==" & vbCrLf, lMime)
+    End Sub
+
+    <Fact>
     Public Sub UsesRichTextOnlyWithoutHtml()
         Dim lMessage = NewMessage()
         lMessage.HtmlText = "  "
@@ -54,7 +65,8 @@ Public Class MessageDefinitionTests
     Public Sub EmbedsTheImagesOfTheFolder()
         Dim lFolder = Path.Combine(Path.GetTempPath(), "mdimg" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(lFolder)
-        File.WriteAllBytes(Path.Combine(lFolder, "logo.gif"), New Byte() {71, 73, 70})
+        Dim lGif = Enumerable.Repeat(CByte(71), 60).ToArray()
+        File.WriteAllBytes(Path.Combine(lFolder, "logo.gif"), lGif)
         Dim lFolderName = Path.GetFileName(lFolder)
         Dim lMessage = NewMessage()
         lMessage.HtmlText = "<html><body><img src=""" & lFolderName & "/logo.gif""></body></html>"
@@ -62,7 +74,7 @@ Public Class MessageDefinitionTests
         Dim lMime = lMessage.GetMimeCode()
         Assert.Contains("<img src=""cid:logo.gif"">", lMime)
         Assert.Contains("------=_MSG_PART_1" & vbCrLf & "Content-Type: image/gif" & vbCrLf & "Content-Transfer-Encoding: base64" & vbCrLf &
-                        "Content-ID: <logo.gif>" & vbCrLf & vbCrLf & "R0lG" & vbCrLf & vbCrLf & "------=_MSG_PART_1--" & vbCrLf, lMime)
+                        "Content-ID: <logo.gif>" & vbCrLf & vbCrLf & Convert.ToBase64String(lGif).Insert(76, vbCrLf) & vbCrLf & vbCrLf & "------=_MSG_PART_1--" & vbCrLf, lMime)
         Directory.Delete(lFolder, True)
     End Sub
 

@@ -52,8 +52,8 @@ namespace AlnedexServer
                         sslStream.AuthenticateAsServer(certificate);
                         stream = sslStream;
                     }
-                    // The plain client sends one byte per character (code page 1252), the SSL client UTF-8.
-                    Encoding encoding = ssl ? Encoding.UTF8 : Encoding.GetEncoding(1252);
+                    // The client sends UTF-8 on both ports.
+                    Encoding encoding = Encoding.UTF8;
                     string request = ReadRequest(stream, encoding);
                     string ip = ((IPEndPoint)client.Client.RemoteEndPoint).Address.ToString();
                     byte[] reply = Encoding.UTF8.GetBytes(FormatReply(mStore.Execute(ParseRequest(request), ip)));

@@ -176,11 +176,11 @@ namespace Alnedex4Cobra.Classes
                 System.Type keywordManagerType = keywordManager.GetType();
                 try
                 {
-                    // The manager is pointed at the current record through reflection. Any failure
-                    // is ignored, and AddKeyword below still runs with CurrentAddress scope.
+                    // The manager is pointed at the current record through reflection. A failure is
+                    // reported, and no keyword is added to the record the manager last pointed at.
                     keywordManagerType.InvokeMember("Bind", System.Reflection.BindingFlags.InvokeMethod, null, keywordManager, new [] {(Object)CurrentAddressID} as object[]);
                 }
-                catch (Exception) { }
+                catch (Exception e) { return errorFirstMessage + Convert.ToString(CurrentAddressID) + errorLastMessage + e.ToString(); }
                 
                 keywordManager.AutoCommit = true;
                 keywordManager.AddKeyword(keywordObject.ID, AddressScope.CurrentAddress);
@@ -288,8 +288,8 @@ namespace Alnedex4Cobra.Classes
 
             if (String.IsNullOrEmpty(SelectedFields)) return;
 
-            // Empty segments are skipped, so "a;;b;" reads only a and b. A repeated ID makes
-            // Dictionary.Add throw.
+            // Empty segments are skipped, so "a;;b;" reads only a and b. A repeated ID is read
+            // again.
             String[] fieldIDs = SelectedFields.Split(';');
 
             foreach (string fieldID in fieldIDs)
@@ -304,7 +304,7 @@ namespace Alnedex4Cobra.Classes
                         // Example: a value a;b is stored as a\;b, so the joined string "a\;b;x;"
                         // still splits on unescaped ';' only.
                         fieldValue = fieldValue.Replace(";", "\\;"); //use escape in member/value to preserve ';'
-                        mRecordFieldValues.Add(fieldID, fieldValue);
+                        mRecordFieldValues[fieldID] = fieldValue;
                         SelectedFieldValues += fieldValue + ";";
                         SelectedFieldDisplayNames += fieldObject.DisplayName + ";";
                     }

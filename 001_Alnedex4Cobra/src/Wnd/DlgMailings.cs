@@ -67,12 +67,12 @@ namespace Alnedex4Cobra.Wnd
             {
                 List<JobInformation> Jobs = Alnedex.RetrieveJobs(50);
                 // A null list means the request failed: the service's error details are shown and
-                // the form is disposed instead of being left with an empty list.
+                // the form is closed instead of being left with an empty list.
                 if (Jobs == null)
                 {
                     XtraMessageBox.Show(Alnedex.GetErrorDetails());
                     DialogResult = DialogResult.None;
-                    this.Dispose();
+                    Close();
                     return;
                 }
          
@@ -115,7 +115,7 @@ namespace Alnedex4Cobra.Wnd
             }
             catch (Exception E2)
             {
-                E2.ToString();
+                XtraMessageBox.Show("Fehler in Modul LoadMailingsList: " + E2.ToString());
             }
         }
 
@@ -245,7 +245,7 @@ namespace Alnedex4Cobra.Wnd
                         //
                         if (E.LastError == "")
                             XtraMessageBox.Show("Keine Verbindung zum 'News & Mail Service' Server möglich. Bitte probieren Sie es später noch einmal oder kontaktieren Sie den Support.");
-                        else
+                        else if (E.LastError != "cancel")
                             XtraMessageBox.Show(E.LastError);
                         //
                         // fertig hier
@@ -293,7 +293,7 @@ namespace Alnedex4Cobra.Wnd
                         //
                         if (E.LastError == "")
                             XtraMessageBox.Show("Keine Verbindung zum 'News & Mail Service' Server möglich. Bitte probieren Sie es später noch einmal oder kontaktieren Sie den Support.");
-                        else
+                        else if (E.LastError != "cancel")
                             XtraMessageBox.Show(E.LastError);
                         //
                         // fertig hier
@@ -343,6 +343,7 @@ namespace Alnedex4Cobra.Wnd
                     DlgErgebnisImport E = new DlgErgebnisImport(shortguid, Convert.ToInt32(strEmpfaenger));
                     // Shown modally with the CRM main window as owner, not this dialog.
                     E.ShowDialog(CobraMain.MainWindow);
+                    E.Dispose();
                 }
             }
             catch (Exception E)
@@ -365,6 +366,7 @@ namespace Alnedex4Cobra.Wnd
                     string shortguid = LVItem.Text;
                     DlgErgebnisRecherche D = new DlgErgebnisRecherche(shortguid);
                     DialogResult R = D.ShowDialog();
+                    D.Dispose();
                     // An OK result from the search dialog also closes this list.
                     if (R == DialogResult.OK)
                         Close();
