@@ -360,7 +360,6 @@ Public Class AlnedexClient
     Public Function RetrieveForms(ByVal aStartTimeDate As String) As List(Of FormInformation)
         Dim lCommand As New RDXMLCommand
         Dim lResponse As RDXMLResponse
-        Dim lAccountInfo As AccountStatus
         Dim lList As New List(Of FormInformation)
 
         'Make sure we can log in, get maxmails and other values etc.
@@ -373,7 +372,6 @@ Public Class AlnedexClient
         End With
 
         lResponse = SendCommand(lCommand)
-        lAccountInfo = New AccountStatus
 
         If lResponse.ResponseString = "RDListOfForms" Then
             Dim lArray = lResponse.MessageToUser.Split(Chr(13))
@@ -413,7 +411,6 @@ Public Class AlnedexClient
     Public Function RetrieveJobs(Optional aNumberOfJobs As Int32 = 50) As List(Of JobInformation)
         Dim lCommand As New RDXMLCommand
         Dim lResponse As RDXMLResponse
-        Dim lAccountInfo As AccountStatus
         Dim lList As New List(Of JobInformation)
 
         'Make sure we can log in, get maxmails and other values etc.
@@ -425,7 +422,6 @@ Public Class AlnedexClient
         End With
 
         lResponse = SendCommand(lCommand)
-        lAccountInfo = New AccountStatus
 
         If lResponse.ResponseString = "RDListOfJobs" Then
             Dim lArray = lResponse.MessageToUser.Split(Chr(13))
@@ -518,7 +514,6 @@ Public Class AlnedexClient
     ''' This function retrieves special query information for a specified jobID.
     ''' </summary>
     Public Function RetrieveSpecialQuery(aJobID As String, aSpecialQuery As String, aSpecialQueryParameter As String) As String
-        Dim lList As New List(Of String)
         Dim lCommand As New RDXMLCommand
         Dim lResponse As RDXMLResponse
 
@@ -646,7 +641,7 @@ Public Class AlnedexClient
         Dim lServerData As String = GetAlnedexServerAddress()
         Dim lResults As String()
 
-        lResults = lServerData.Split(CType(":", Char))
+        lResults = lServerData.Split(":"c)
 
         If lResults.Count = 2 Then
             ServerIP = lResults(0)
@@ -705,7 +700,7 @@ Public Class AlnedexClient
             Dim client = New TcpClient(ServerIP, SSLPort)
             Console.WriteLine("Client connected.")
             ' Create an SSL stream that will close the client's stream.
-            Dim sslStream As SslStream = New SslStream((client.GetStream()), False, New RemoteCertificateValidationCallback(AddressOf ValidateServerCertificate), Nothing)
+            Dim sslStream As SslStream = New SslStream(client.GetStream(), False, New RemoteCertificateValidationCallback(AddressOf ValidateServerCertificate), Nothing)
             sslStream.ReadTimeout = 30000
             sslStream.WriteTimeout = 30000
             ' Set timeouts for the read and write to 30 seconds.
@@ -749,7 +744,7 @@ Public Class AlnedexClient
                     'Timeout
                 End If
             End While
-            Dim lHasErrors As String = ReadSSLResponse(sslStream, lResults)
+            ReadSSLResponse(sslStream, lResults)
             client.Close()
             sslStream.Close()
 
@@ -851,7 +846,7 @@ Public Class AlnedexClient
             Dim iReadBytes As Int32
             Dim sCumulativeReceivedA As String
             Dim sLastMsgReceivedA As String
-            Dim sm_iTimeout As Int32
+            Dim iTimeout As Int32
 
             Dim iResult As Int32 = 0
             Dim socket As Socket = New Socket(Sockets.AddressFamily.InterNetwork, Sockets.SocketType.Stream,
@@ -869,15 +864,12 @@ Public Class AlnedexClient
 
             sCumulativeReceivedA = ""
             sLastMsgReceivedA = ""
-            sm_iTimeout = Timeout
+            iTimeout = Timeout
             iTimedOut = 0
 
             If ((iResult = 0) And socket.Connected) Then
                 Dim bArray() As Byte
                 bArray = New Byte(mMaxBuffString) {}
-                ReDim bArray(mMaxBuffString)
-
-                Dim bDataWaiting As Boolean = False
 
 
                 LogCall("Alnedex.SendCommand: Begin of transmission to " & ServerIP)
@@ -917,7 +909,7 @@ Public Class AlnedexClient
 
                     If sLastMsgReceivedA = "" Then
                         iTimedOut = iTimedOut + 300
-                        If iTimedOut >= sm_iTimeout Then
+                        If iTimedOut >= iTimeout Then
                             mHasError = True
                             mErrorDetails = "Timeout connecting to " & ServerIP & ":" & ServerPort
                             mConnectionStatus = ConnectionStatus.TIME_OUT
@@ -971,13 +963,12 @@ Public Class AlnedexClient
     Private Function SubmitData(ByVal aString As String, ByVal aSocket As Socket) As Boolean
         Try
             Dim lBuffToSend(mMaxBuffString) As Byte
-            ReDim lBuffToSend(mMaxBuffString)
             Dim lChars() As Char
 
             Dim lMaxSendSize As Integer
             Dim lCurSendSize As Integer
-            Dim lBytesSent As Integer
-            Dim lLenghtOfBuffer As Integer
+            Dim lCharsSent As Integer
+            Dim lLengthOfString As Integer
 
             Dim lSubStr As String
 
@@ -985,20 +976,20 @@ Public Class AlnedexClient
             lMaxSendSize = lBuffToSend.Length()
 
             'Data to send:
-            lLenghtOfBuffer = aString.Length()
-            lBytesSent = 0
+            lLengthOfString = aString.Length()
+            lCharsSent = 0
 
 
-            While lBytesSent < lLenghtOfBuffer
+            While lCharsSent < lLengthOfString
                 'Calculate how much we can still send
-                If (lLenghtOfBuffer - lBytesSent) > lMaxSendSize Then
+                If (lLengthOfString - lCharsSent) > lMaxSendSize Then
                     lCurSendSize = lMaxSendSize
                 Else
-                    lCurSendSize = (lLenghtOfBuffer - lBytesSent)
+                    lCurSendSize = (lLengthOfString - lCharsSent)
                 End If
 
                 'Get string
-                lSubStr = aString.Substring(lBytesSent, lCurSendSize)
+                lSubStr = aString.Substring(lCharsSent, lCurSendSize)
 
                 'Create Byte array
                 lChars = lSubStr.ToCharArray()
@@ -1008,7 +999,7 @@ Public Class AlnedexClient
 
                 aSocket.Send(lByteArray)
 
-                lBytesSent = lBytesSent + lCurSendSize
+                lCharsSent = lCharsSent + lCurSendSize
             End While
             Return True
 
@@ -1025,8 +1016,6 @@ Public Class AlnedexClient
             If aDateTime = "" Then
                 Return ""
             End If
-
-            Dim lReturn As String = ""
 
             'Form data displayed uses CultureInfo as it was recorded posted on the Website and saved in our DB.
             Dim provider = New System.Globalization.CultureInfo("en-US", True)
@@ -1045,9 +1034,6 @@ Public Class AlnedexClient
             Debug.Print("{0,-20:yyyy-MM-dd HH:mm}{1,-20:yyyy-MM-dd HH:mm}" + "{2,-12}{3}", lLocalDateTime, utcDate, tspan,
                         localZone.IsDaylightSavingTime(utcDate))
 
-            Dim lYear As String = localDateTime.Year.ToString
-            Dim lMonth As String = localDateTime.Month.ToString
-            Dim lDay As String = localDateTime.Day.ToString
             Dim lDateString As String = Format(utcDate, "HH:mm yyyy/dd/MM")
             Return lDateString
         Catch ex As Exception
@@ -1187,15 +1173,14 @@ Public Class AlnedexClient
             If lResponse.ResponseString = "RetDoNotEmailOk" Then
                 Dim lResults = lResponse.Report.Split(Chr(10))
 
-                For Each lItem In lResults
-                    Dim lLine As String = lItem
+                For Each lLine As String In lResults
                     Dim lFields = lLine.Split(";"c)
                     If lFields.Count = 6 Then
                         Dim lItemToAdd As New DoNotEmailListItem
-                        lItemToAdd.EmailAddress = Convert.ToString(lFields(0))
-                        lItemToAdd.JobID = Convert.ToString(lFields(1))
-                        lItemToAdd.TimeDate = Convert.ToString(lFields(3))
-                        lItemToAdd.Type = Convert.ToString(lFields(4))
+                        lItemToAdd.EmailAddress = lFields(0)
+                        lItemToAdd.JobID = lFields(1)
+                        lItemToAdd.TimeDate = lFields(3)
+                        lItemToAdd.Type = lFields(4)
                         If lItemToAdd.Type <> "InvUser" Then
                             lDoNotEmailList.Add(lItemToAdd)
                         End If
@@ -1260,7 +1245,7 @@ Public Class AlnedexClient
 
             lCounter += 1
             If lCounter = 50 Then
-                Debug.Print("Processing record " & CType(lTotalCounter, String))
+                Debug.Print("Processing record " & lTotalCounter)
                 lCounter = 0
             End If
         Next
@@ -1529,7 +1514,7 @@ Public Class AlnedexClient
                 Return Nothing
             End If
 
-            Dim lResults = lResponse.MessageToUser.Split(CType("|", Char))
+            Dim lResults = lResponse.MessageToUser.Split("|"c)
 
             If lResults.Count = 7 Then
                 lReturnStruct.RecipientCount = lResults(0)
@@ -1581,7 +1566,7 @@ Public Class AlnedexClient
                 Return Nothing
             End If
 
-            Dim lResults = lResponse.MessageToUser.Split(CType("|", Char))
+            Dim lResults = lResponse.MessageToUser.Split("|"c)
 
             If lResults.Count = 9 Then
                 lReturnStruct.TotalRecipients = lResults(0)
