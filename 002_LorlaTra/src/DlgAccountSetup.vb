@@ -35,18 +35,14 @@ Public Class DlgAccountSetup
                 Exit Sub
             End If
             'OK pre-checks are done, now query the server for account verification
-            Dim ServerIP As String
-            Dim ServerPort As String
-            ServerIP = mAlnedexServer
-            ServerPort = mEmunServerPort
             ' Here you are connecting to your ALNEDEX server.
-            Dim AnAlnedexClient As New LorlaTra.AlnedexClient
+            Dim AnAlnedexClient As New AlnedexClient
             With AnAlnedexClient
-                .ServerIP = ServerIP
-                .ServerPort = ServerPort
+                .ServerIP = mAlnedexServer
+                .ServerPort = mEmunServerPort
                 .UserName = EUserName.Text
                 .Password = EPassword.Text
-                Dim Status As LorlaTra.AccountStatus = .RetrieveAccountStat()
+                .RetrieveAccountStat()
             End With
             Me.Cursor = Cursors.Default
             If AnAlnedexClient.HasError Then

@@ -81,13 +81,11 @@ Public Class DlgTrialSignUp
     Protected Sub CreateTrial()
         Me.Cursor = Cursors.WaitCursor
         Dim alnedex As AlnedexClient
-        Dim anEmunServer As String = mAlnedexServer
-        Dim anEmunServerPort As String = CStr(mEmunServerPort)
         alnedex = New AlnedexClient
         Dim anAlnedexUser As String = ""
         With alnedex
-            .ServerIP = anEmunServer
-            .ServerPort = CInt(anEmunServerPort)
+            .ServerIP = mAlnedexServer
+            .ServerPort = mEmunServerPort
             anAlnedexUser = .CreateTrial(Me.EName.Text, Me.EEmail.Text, Me.EPassword.Text)
         End With
         Me.Cursor = Cursors.Default

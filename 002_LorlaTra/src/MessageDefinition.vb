@@ -6,7 +6,6 @@ Imports System.Text
 ''' followed by inline images.
 ''' </summary>
 Public Class MessageDefinition
-    Inherits Object
 
     ''' <summary>
     ''' A non-empty CustomMime is returned as is, with no images, removal link or tracking applied.
@@ -158,8 +157,7 @@ Public Class MessageDefinition
             'encapsulate the string data inside a UTF8 base 64 declaration as per RFC 2047
 
             If includeISO = True Then
-                Dim returnString As String = "=?UTF-8?B?" & base64String & "?="
-                Return returnString
+                Return "=?UTF-8?B?" & base64String & "?="
             Else
                 Return Convert.ToBase64String(byteArray, Base64FormattingOptions.InsertLineBreaks)
             End If
@@ -333,8 +331,7 @@ Public Class MessageDefinition
         Try
 
             bytes = System.IO.File.ReadAllBytes(aFileName)
-            Dim base64 As String = System.Convert.ToBase64String(bytes, Base64FormattingOptions.InsertLineBreaks)
-            Return base64
+            Return System.Convert.ToBase64String(bytes, Base64FormattingOptions.InsertLineBreaks)
 
         Catch ex As Exception
             Throw
