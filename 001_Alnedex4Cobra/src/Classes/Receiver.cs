@@ -178,7 +178,7 @@ namespace Alnedex4Cobra.Classes
                 {
                     // The manager is pointed at the current record through reflection. A failure is
                     // reported, and no keyword is added to the record the manager last pointed at.
-                    keywordManagerType.InvokeMember("Bind", System.Reflection.BindingFlags.InvokeMethod, null, keywordManager, new [] {(Object)CurrentAddressID} as object[]);
+                    keywordManagerType.InvokeMember("Bind", System.Reflection.BindingFlags.InvokeMethod, null, keywordManager, new object[] { CurrentAddressID });
                 }
                 catch (Exception e) { return errorFirstMessage + Convert.ToString(CurrentAddressID) + errorLastMessage + e.ToString(); }
                 
